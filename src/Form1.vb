@@ -11,11 +11,12 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Dim Dossier_fichiers_charges As String
-    Dim Sous_dossier As String
+    Dim Sous_dossier As String = "\"
     Dim Reseau As String
     Dim Dossier_reseau As Integer
     Dim liste_dossier As String()
     Dim wsExcel As Excel.Worksheet
+    Dim wbExcel As Excel.Workbook
     Dim niveau As String
     Dim debut_colonne As Integer
     Dim fin_colonne As Integer
@@ -84,6 +85,15 @@ Partial Public Class Form1
         Label12.Visible = False
         ProgressBar1.Visible = False
     End Sub
+    Function Rechercher_la_ligne(ByVal nom As String) As Integer
+        'Ligne de l'élève : son nom en colonne A, à partir de la ligne 3
+        Dim ligne As Integer
+        ligne = 3
+        While wsExcel.Cells(ligne, 1).Value <> nom
+            ligne = ligne + 1
+        End While
+        Rechercher_la_ligne = ligne
+    End Function
     'Fonction_validation_competence'
     Function VALIDER(ByVal Test As String) As Boolean
         Dim j As Integer
@@ -178,7 +188,7 @@ Partial Public Class Form1
     End Sub
 #End Region
 #Region "Chargement du dossier"
-    Private Sub CheckBox15_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox15_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox15.CheckedChanged
         ' While this box is checked, all three groups are shown, but the ones whose option is
         ' unchecked are greyed out. Unchecking it re-enables them and hides those same groups
         ' again.
@@ -217,7 +227,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub TextBox4_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox4_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox4.TextChanged
         ' The match is exact and case-sensitive. On any other text the extra options are hidden
         ' and also unchecked, so a hidden option cannot stay selected.
         If TextBox4.Text = "plus" Then
@@ -237,8 +247,9 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub CheckBox16_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox16_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox16.CheckedChanged
         'Si on coche la case, on fait apparaître le dialog1 pour la saisie du sous dossier
+        If CheckBox16.CheckState = Windows.Forms.CheckState.Unchecked And CheckBox18.CheckState = Windows.Forms.CheckState.Unchecked Then Sous_dossier = "\"
         If CheckBox16.Visible = True And CheckBox16.CheckState = Windows.Forms.CheckState.Checked Then
             'Condition d'exceptions
             If CheckBox4.CheckState = Windows.Forms.CheckState.Checked Then
@@ -249,7 +260,7 @@ Partial Public Class Form1
             Else
                 Dialog1.TextBox1.Text = ""
                 Dialog1.TextBox1.ReadOnly = False
-                Dialog1.ShowDialog()
+                If Dialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then Sous_dossier = "\" & Dialog1.TextBox1.Text & "\"
             End If
         End If
     End Sub
@@ -272,9 +283,14 @@ Partial Public Class Form1
         Lecture_dossier = liner
         Exit Function
     End Function
+    Private Function lecture_reseau(ByVal wsExcel1 As Object) As String
+        'Le dossier réseau est écrit dans la cellule B1
+        lecture_reseau = wsExcel1.Cells(1, 2).Value
+    End Function
 
 
-    Private Sub CheckBox18_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox18_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox18.CheckedChanged
+        If CheckBox16.CheckState = Windows.Forms.CheckState.Unchecked And CheckBox18.CheckState = Windows.Forms.CheckState.Unchecked Then Sous_dossier = "\"
         If CheckBox18.Visible = True And CheckBox18.CheckState = Windows.Forms.CheckState.Checked Then
             'Condition d'exceptions
             If CheckBox11.CheckState = Windows.Forms.CheckState.Checked Then
@@ -286,7 +302,7 @@ Partial Public Class Form1
             Else
                 Dialog1.TextBox1.Text = ""
                 Dialog1.TextBox1.ReadOnly = False
-                Dialog1.ShowDialog()
+                If Dialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then Sous_dossier = "\" & Dialog1.TextBox1.Text & "\"
 
             End If
         End If
@@ -336,6 +352,18 @@ Partial Public Class Form1
         Dialog2.ListBox1.Items.Clear()
 
     End Sub
+    Private Function Erreur_dossier(ByVal eleve As String, ByVal liste As Object, ByVal reseau As String, ByVal dossier As String, ByVal sous_dossier As String, ByRef k As Integer, ByVal fichier As String, ByVal complement As String) As Boolean
+        'Le dossier de la classe ou le fichier de l'élève manque : une ligne d'erreur, suivie du complément
+        Erreur_dossier = True
+        If Not IO.Directory.Exists(reseau & "\" & dossier) Then
+            liste.Items.Add("Élève " & eleve & " : dossier introuvable " & reseau & "\" & dossier & complement)
+        ElseIf Not IO.File.Exists(reseau & "\" & dossier & sous_dossier & fichier) Then
+            liste.Items.Add("Élève " & eleve & " : fichier introuvable " & reseau & "\" & dossier & sous_dossier & fichier & complement)
+        Else
+            Erreur_dossier = False
+        End If
+        If Erreur_dossier = True Then k = k + 1
+    End Function
 
     Private Sub CheckBox19_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
@@ -353,6 +381,53 @@ Partial Public Class Form1
 
     End Sub
 
+#End Region
+#Region "Ouverture du classeur"
+    Sub Ouvrir_classeur(ByVal chemin As String)
+        'Première feuille du classeur : son nom est le niveau, ses élèves remplissent ListBox1
+        wbExcel = CreateObject("Excel.Application").Workbooks.Open(chemin)
+        wsExcel = wbExcel.Worksheets(1)
+        niveau = wsExcel.Name
+        Dossier_fichiers_charges = wbExcel.Path
+        debut_colonne = Lecture_dossier(wsExcel)
+        fin_colonne = debut_colonne + 1
+        While Len(wsExcel.Cells(2, fin_colonne).Value) > 0
+            fin_colonne = fin_colonne + 1
+        End While
+        ListBox1.Items.Clear()
+        Dim ligne As Integer
+        ligne = 3
+        While Len(wsExcel.Cells(ligne, 1).Value) > 0
+            ListBox1.Items.Add(wsExcel.Cells(ligne, 1).Value)
+            ligne = ligne + 1
+        End While
+        Button2.Enabled = True
+        Button3.Enabled = True
+    End Sub
+
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        If OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            Call Ouvrir_classeur(OpenFileDialog1.FileName)
+        End If
+    End Sub
+
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+        'Les couleurs sont enregistrées dans le classeur
+        Call Validation_Compétences(ListBox1)
+        wbExcel.Save()
+    End Sub
+
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+        'Barre de progression préparée comme dans Validation_Compétences, un pas par élève
+        ProgressBar1.Value = 0
+        ProgressBar1.Step = 1
+        ProgressBar1.Maximum = ListBox1.Items.Count
+        Label12.Visible = True
+        ProgressBar1.Visible = True
+        Call Chargement_des_fichiers(ListBox1)
+        Label12.Visible = False
+        ProgressBar1.Visible = False
+    End Sub
 #End Region
 
 End Class
