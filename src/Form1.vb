@@ -271,9 +271,9 @@ Partial Public Class Form1
         Fin_boucle = False
         While Fin_boucle = False
             ' Scans row 2 from column 1 rightwards for the exact header "Dossier élève" and
-            ' returns its column number. The loop has no other stop, so the header must exist in
-            ' row 2.
-            If wsExcel1.Cells(2, liner).Value <> "Dossier élève" Then
+            ' returns its column number. The scan also stops at the first empty header, whose
+            ' column is returned when row 2 lacks "Dossier élève".
+            If wsExcel1.Cells(2, liner).Value <> "Dossier élève" And Len(wsExcel1.Cells(2, liner).Value) > 0 Then
                 liner = liner + 1
             Else
                 Fin_boucle = True

@@ -132,12 +132,19 @@ Public Class Form1Tests
             f.Ouvrir_classeur(chemin)
             f.TextBox3.Text = "bilan.xlsx"
             f.Button3.PerformClick()
+            Assert.Equal("bilan 1", IO.File.ReadAllText(IO.Path.GetDirectoryName(chemin) & "/Eleve1-5e-bilan.xlsx"))
+            Assert.StartsWith("Voici les erreurs", message)
+            Assert.Equal(2, erreurs.Count)
+            Assert.Contains("Eleve2", erreurs(0))
+            Assert.Contains("Eleve3", erreurs(1))
+            'Sans en-tête « Dossier élève » en ligne 2 : une erreur par élève, le chargement va à son terme
+            erreurs.Clear()
+            chemin = Classeur(reseau, {"Élève", "Classe", "C1"}, {"Eleve1", "6A", "OOX"})
+            f.Ouvrir_classeur(chemin)
+            f.Button3.PerformClick()
+            Assert.Equal(1, erreurs.Count)
+            Assert.False(IO.File.Exists(IO.Path.GetDirectoryName(chemin) & "/Eleve1-5e-bilan.xlsx"))
         End Using
         RemoveHandler d.VisibleChanged, reponse
-        Assert.Equal("bilan 1", IO.File.ReadAllText(IO.Path.GetDirectoryName(chemin) & "/Eleve1-5e-bilan.xlsx"))
-        Assert.StartsWith("Voici les erreurs", message)
-        Assert.Equal(2, erreurs.Count)
-        Assert.Contains("Eleve2", erreurs(0))
-        Assert.Contains("Eleve3", erreurs(1))
     End Sub
 End Class
