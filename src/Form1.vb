@@ -265,22 +265,22 @@ Partial Public Class Form1
         End If
     End Sub
     Private Function Lecture_dossier(ByVal wsExcel1 As Object) As Object
-        Dim liner As Integer
-        liner = 1
+        Dim colonne As Integer
+        colonne = 1
         Dim Fin_boucle As Boolean
         Fin_boucle = False
         While Fin_boucle = False
             ' Scans row 2 from column 1 rightwards for the exact header "Dossier élève" and
             ' returns its column number. The scan also stops at the first empty header, whose
             ' column is returned when row 2 lacks "Dossier élève".
-            If wsExcel1.Cells(2, liner).Value <> "Dossier élève" And Len(wsExcel1.Cells(2, liner).Value) > 0 Then
-                liner = liner + 1
+            If wsExcel1.Cells(2, colonne).Value <> "Dossier élève" And Len(wsExcel1.Cells(2, colonne).Value) > 0 Then
+                colonne = colonne + 1
             Else
                 Fin_boucle = True
             End If
         End While
 
-        Lecture_dossier = liner
+        Lecture_dossier = colonne
         Exit Function
     End Function
     Private Function lecture_reseau(ByVal wsExcel1 As Object) As String
